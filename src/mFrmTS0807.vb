@@ -459,6 +459,7 @@ Public Class mFrmTS0807
             .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True    '年
 
             '２．２画面初期処理 
+            subCommand_処理()       'コマンド引数（１番目）でプリント条件（ラジオ２）を選ぶ
             .ShowDialog()
             ' ShowDialog blocks until the range dialog closes, so the program ends with it.
             Me.Close()
@@ -467,8 +468,8 @@ Public Class mFrmTS0807
 
     End Sub
     ''' <summary>
-    ''' Applies the first command-line value to radio group 2 when that group is in use. Values 1 to
-    ''' 6 pick that option; a missing, non-numeric, zero or other value picks option 6.
+    ''' Applies the first command-line value to radio group 2 (プリント条件) when that group is in
+    ''' use. Values 1 to 6 pick that option; anything else or nothing picks option 6 (期間指定).
     ''' </summary>
     Private Sub subCommand_処理()
 

@@ -1,0 +1,11 @@
+Imports System.Data.OracleClient
+
+Namespace cls共通
+
+    ''' <summary>商品マスタ（本プログラムでは接続と共通オブジェクトのみ使用）</summary>
+    Public Class mCls商品
+        Public mcnnMate As OracleConnection
+        Public mobjcommDB As mCls共通DB
+    End Class
+
+End Namespace

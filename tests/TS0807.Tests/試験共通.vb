@@ -1,0 +1,89 @@
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' 試験用の共通処理。プログラムは本来の Main（STA スレッド）で起動し、プリント範囲画面が
+''' 表示されたところから、画面のスレッド上で操作する。
+''' </summary>
+Public Module 試験共通
+    Private mthdUI As Thread
+    Public gfrmMain As mFrmTS0807
+
+    ''' <summary>プログラムを起動し、プリント範囲画面が表示されるまで待つ（起動済みなら何もしない）</summary>
+    Public Sub 起動()
+        If mthdUI IsNot Nothing AndAlso mthdUI.IsAlive Then Exit Sub
+        mthdUI = New Thread(
+            Sub()
+                ' FormClosed が Nothing にした共通オブジェクトを、再起動のため作り直す
+                gobjCommDB = New cls共通.mCls共通DB : gobjTenpo = New cls共通.mCls店舗
+                gobjBumon = New cls共通.mCls部門 : gobjSiire = New cls共通.mCls仕入先
+                gobjSname = New cls共通.mCls社員 : gobjSystm = New cls共通.mClsシステム
+                gFrmMs_Get = New FrmMs_Get : gFrm買掛売掛明細 = New Frm買掛売掛明細
+                gFrmプリント範囲 = New Frmプリント範囲
+                gdtbMain = New DataTable : mcnnMate = New System.Data.OracleClient.OracleConnection
+                gfrmMain = New mFrmTS0807()
+                Application.Run(gfrmMain)
+            End Sub)
+        mthdUI.SetApartmentState(ApartmentState.STA)
+        mthdUI.IsBackground = True
+        mthdUI.Start()
+        待つ(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso CBool(gFrmプリント範囲.Invoke(Function() gFrmプリント範囲.Visible)))
+    End Sub
+
+    ''' <summary>F1（終了）を押し、プログラムの終了を待つ</summary>
+    Public Sub 終了()
+        If mthdUI Is Nothing OrElse Not mthdUI.IsAlive Then Exit Sub
+        Dim frm As Frmプリント範囲 = gFrmプリント範囲
+        frm.BeginInvoke(New Action(Sub() gfrmMain.gFrmプリント範囲_Out(1)))
+        Assert.True(mthdUI.Join(20000), "プログラムが終了しない")
+    End Sub
+
+    ''' <summary>画面のスレッドで処理を実行して結果を返す</summary>
+    Public Function 画面(Of T)(ByVal fnc As Func(Of T)) As T
+        Return CType(gFrmプリント範囲.Invoke(fnc), T)
+    End Function
+
+    Public Sub 画面(ByVal act As Action)
+        gFrmプリント範囲.Invoke(act)
+    End Sub
+
+    ''' <summary>モーダル画面を開く処理を画面のスレッドへ送り、戻りを待たない</summary>
+    Public Function 画面送信(ByVal act As Action) As IAsyncResult
+        Return gFrmプリント範囲.BeginInvoke(act)
+    End Function
+
+    ''' <summary>非公開メンバーの呼出し（メソッドまたはフィールド）</summary>
+    Public Function 呼出(ByVal obj As Object, ByVal strName As String, ParamArray args() As Object) As Object
+        Dim flg As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim mi As MethodInfo = obj.GetType().GetMethod(strName, flg)
+        If mi IsNot Nothing Then Return mi.Invoke(obj, args)
+        Return obj.GetType().GetField(strName, flg).GetValue(obj)
+    End Function
+
+    ''' <summary>xdotool で利用者と同じくキーを押す／文字を打つ（例: "shift+F1", "Return"）</summary>
+    Public Sub キー(ByVal ParamArray strKeys() As String)
+        xdotool("key --delay 100 " & String.Join(" ", strKeys))
+    End Sub
+
+    Public Sub 入力(ByVal strText As String)
+        xdotool("type --delay 30 '" & strText & "'")
+    End Sub
+
+    Private Sub xdotool(ByVal strArgs As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("bash", "-c ""xdotool " & strArgs.Replace("""", "\""") & """") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Thread.Sleep(300)
+    End Sub
+
+    ''' <summary>条件が成り立つまで待つ（20 秒で失敗）</summary>
+    Public Sub 待つ(ByVal fnc As Func(Of Boolean), Optional ByVal intMs As Integer = 20000)
+        Dim dtm As Date = Now.AddMilliseconds(intMs)
+        Do Until fnc()
+            If Now > dtm Then Throw New TimeoutException("待ち時間切れ")
+            Thread.Sleep(100)
+        Loop
+    End Sub
+End Module
