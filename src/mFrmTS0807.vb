@@ -289,6 +289,7 @@ Public Class mFrmTS0807
         ' Must come after the command line is saved, because subXml_to_項目Data parses mstrCommand
         ' at its end.
         subXml_画面定義_Read()
+        If gobjCommDB Is Nothing Then Exit Sub     '画面定義エラーで閉じた（FormClosed 済み）
 
         gobjSystm.subシステム_Clear_All()
 
@@ -309,6 +310,7 @@ Public Class mFrmTS0807
 
         '２．２画面初期処理 
         Dim i As Integer = 0        ' ループ用カウンター
+        If gFrmプリント範囲 Is Nothing Then Exit Sub     'Load で閉じた（Mono は閉じたフォームにも Shown を送る）
         ' The main form is only a disabled host. All work happens in this dialog, and closing the
         ' dialog closes the main form as well.
         With gFrmプリント範囲
@@ -462,6 +464,7 @@ Public Class mFrmTS0807
             subCommand_処理()       'コマンド引数（１番目）でプリント条件（ラジオ２）を選ぶ
             .ShowDialog()
             ' ShowDialog blocks until the range dialog closes, so the program ends with it.
+            Me.Enabled = True       'Mono は使用不可のフォームの Close を無視するため
             Me.Close()
 
         End With
@@ -541,6 +544,7 @@ Public Class mFrmTS0807
                 'エラーが発生した時は
                 'Xml画面定義ファイルをクローズする
                 objStrReader.Close()
+                Me.Enabled = True       'Mono は使用不可のフォームの Close を無視するため
                 Me.Close()
             End Try
         Else

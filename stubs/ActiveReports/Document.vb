@@ -57,10 +57,11 @@ Namespace DataDynamics.ActiveReports
 
         Public Sub Print()
             Dim intP As Integer = 0
-            Using pd As New PrintDocument With {.PrinterSettings = Printer, .PrintController = New StandardPrintController}
+            Using pd As New PrintDocument With {.PrinterSettings = Printer}
                 AddHandler pd.PrintPage, Sub(s, e)
                                              Using bmp = Pages(intP).ToBitmap(200)
-                                                 If bmp.Width > bmp.Height Then bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                                                 '横長のページは縦の用紙に回して描く（Mono の Landscape 指定では向きが崩れる）
+                                                 If bmp.Width > bmp.Height Then bmp.RotateFlip(RotateFlipType.Rotate270FlipNone)
                                                  e.Graphics.PageUnit = GraphicsUnit.Display
                                                  e.Graphics.DrawImage(bmp, 0, 0, bmp.Width \ 2, bmp.Height \ 2)
                                              End Using

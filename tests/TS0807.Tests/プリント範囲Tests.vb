@@ -6,23 +6,33 @@ Imports System.Threading
 ''' </summary>
 Public Class プリント範囲Tests
 
-    ''' <summary>xdotool でプリント範囲画面の (X, Y) をクリックする（キー入力先を画面にするため）</summary>
+    ''' <summary>xdotool でプリント範囲画面の (X, Y) をクリックする（キー入力先をその項目にする）</summary>
     Private Shared Sub クリック(ByVal intX As Integer, ByVal intY As Integer)
-        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ""^TS0807買掛管理表$"" mousemove --window %1 " & intX & " " & intY & " click 1") With {.UseShellExecute = False})
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "search --onlyvisible --name ^TS0807 mousemove --window %1 " & intX & " " & intY & " click 1") With {.UseShellExecute = False})
             p.WaitForExit()
         End Using
         Thread.Sleep(300)
     End Sub
 
+    ''' <summary>画面の Load（項目の配置）が済むまで待つ（Load が gcntFP を自分の CntFP にする）</summary>
+    Private Shared Sub 表示待ち()
+        待つ(Function() 画面(Function() gcntFP Is gFrmプリント範囲.CntFP))
+        Thread.Sleep(500)
+    End Sub
+
+    Private Shared Function 担当者画面あり() As Boolean
+        Return 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text = "担当者変更"))
+    End Function
+
     ''' <summary>Shift+F1 を押し、担当者番号を打って Return</summary>
     Private Shared Sub 担当者入力(ByVal strCD As String)
-        クリック(40, 400)
+        クリック(240, 135)          '店舗コード（From）
         キー("shift+F1")
-        待つ(Function() 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text = "担当者変更")))
+        待つ(AddressOf 担当者画面あり)
         Thread.Sleep(500)
         入力(strCD)
         キー("Return")
-        待つ(Function() 画面(Function() Not Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text = "担当者変更")))
+        待つ(Function() Not 担当者画面あり())
     End Sub
 
     <Fact>
@@ -31,6 +41,7 @@ Public Class プリント範囲Tests
         Dim bytBack() As Byte = File.ReadAllBytes(strIni)
         Try
             起動()
+            表示待ち()
             Dim strMsg91 As String = 画面(Function() If(gobjCommDB.FncGET_MSG(91, 91), gobjCommDB.mstrMsg_1, "?"))
 
             担当者入力("2")
@@ -50,7 +61,10 @@ Public Class プリント範囲Tests
         End Try
     End Sub
 
-    ''' <summary>起動引数を strCommand にして起動し（Load の引数解析を通す）、プリント条件の選択を返す</summary>
+    ''' <summary>
+    ''' 起動引数を strCommand として本来の Main と同じく起動し（Load の後、Shown の前に引数の解析を通し直す）、
+    ''' プリント条件の選択（取引有のみ, 全て, 期間指定）を読んで F1 で終える
+    ''' </summary>
     Private Shared Function プリント条件(ByVal strCommand As String) As Boolean()
         終了()
         gudtラジオボックス項目Data(2) = New ボックス項目Data      '前回の起動で立てた選択を消す
@@ -69,8 +83,10 @@ Public Class プリント範囲Tests
         thd.SetApartmentState(ApartmentState.STA)
         thd.IsBackground = True
         thd.Start()
-        待つ(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso CBool(gFrmプリント範囲.Invoke(Function() gFrmプリント範囲.Visible)))
-        Dim blnChk() As Boolean = 画面(Function() New Boolean() {gFrmプリント範囲.rbn2_1.Checked, gFrmプリント範囲.rbn2_2.Checked, gFrmプリント範囲.rbn2_6.Checked})
+        待つ(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso
+                       CBool(gFrmプリント範囲.Invoke(Function() gcntFP Is gFrmプリント範囲.CntFP)))
+        Dim blnChk() As Boolean = CType(gFrmプリント範囲.Invoke(
+            Function() New Boolean() {gFrmプリント範囲.rbn2_1.Checked, gFrmプリント範囲.rbn2_2.Checked, gFrmプリント範囲.rbn2_6.Checked}), Boolean())
         gFrmプリント範囲.BeginInvoke(New Action(Sub() gfrmMain.gFrmプリント範囲_Out(1)))
         Assert.True(thd.Join(20000), "プログラムが終了しない")
         Return blnChk
@@ -86,6 +102,7 @@ Public Class プリント範囲Tests
     <Fact>
     Public Sub 店舗コードは5バイトを超えて入力できない()
         起動()
+        表示待ち()
         クリック(240, 135)          '店舗コード（From）
         キー("ctrl+a", "BackSpace")
         入力("1234567")

@@ -4,14 +4,8 @@
 ''' 行は "店舗/仕入先:前残,支払,仕入,消費税,仕入税込,残高,年仕入,年消費税,年仕入税込"。
 ''' </summary>
 Public Class 問合せTests
-    Implements IDisposable
-
     Public Sub New()
         起動()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        終了()
     End Sub
 
     ''' <summary>プリント範囲画面に条件を入れて実行条件チェックを行う（False なら問合せない）</summary>
@@ -39,7 +33,7 @@ Public Class 問合せTests
                呼出(gfrmMain, "sub問合せ実行処理")
            End Sub)
         Return gdtbMain.Rows.Cast(Of DataRow).Select(
-            Function(r) r("TENPO") & "/" & r("SIIRECD") & ":" & String.Join(",",
+            Function(r) CStr(r("TENPO")) & "/" & CStr(r("SIIRECD")) & ":" & String.Join(",",
                 {"ZENZAN", "HARAI", "SIIRE", "TAX", "SIIRE_S", "ZAN", "SIIRE_Y", "TAX_Y", "SIIRE_S_Y"}.Select(Function(c) CDec(r(c)).ToString("0")))).ToArray()
     End Function
 

@@ -9,11 +9,13 @@ Imports System.Threading
 ''' </summary>
 Public Module 試験共通
     Private mthdUI As Thread
+    Private mqueAct As New Concurrent.ConcurrentQueue(Of Action)
     Public gfrmMain As mFrmTS0807
 
     ''' <summary>プログラムを起動し、プリント範囲画面が表示されるまで待つ（起動済みなら何もしない）</summary>
-    Public Sub 起動()
+    Public Sub 起動(Optional ByVal blnDialog As Boolean = True)
         If mthdUI IsNot Nothing AndAlso mthdUI.IsAlive Then Exit Sub
+        Dim evt As New ManualResetEventSlim
         mthdUI = New Thread(
             Sub()
                 ' FormClosed が Nothing にした共通オブジェクトを、再起動のため作り直す
@@ -24,34 +26,59 @@ Public Module 試験共通
                 gFrmプリント範囲 = New Frmプリント範囲
                 gdtbMain = New DataTable : mcnnMate = New System.Data.OracleClient.OracleConnection
                 gfrmMain = New mFrmTS0807()
+                ' 試験からの操作は、画面スレッドのタイマーで取り出して実行する（モーダル画面の間も動く）
+                Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+                AddHandler tmr.Tick, Sub()
+                                         Dim act As Action = Nothing
+                                         While mqueAct.TryDequeue(act) : act() : End While
+                                     End Sub
+                tmr.Start()
+                evt.Set()
                 Application.Run(gfrmMain)
+                tmr.Dispose()
             End Sub)
         mthdUI.SetApartmentState(ApartmentState.STA)
         mthdUI.IsBackground = True
         mthdUI.Start()
-        待つ(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso CBool(gFrmプリント範囲.Invoke(Function() gFrmプリント範囲.Visible)))
+        evt.Wait()
+        If blnDialog Then 待つ(Function() 画面(Function() gFrmプリント範囲.Visible))
     End Sub
 
     ''' <summary>F1（終了）を押し、プログラムの終了を待つ</summary>
     Public Sub 終了()
         If mthdUI Is Nothing OrElse Not mthdUI.IsAlive Then Exit Sub
-        Dim frm As Frmプリント範囲 = gFrmプリント範囲
-        frm.BeginInvoke(New Action(Sub() gfrmMain.gFrmプリント範囲_Out(1)))
-        Assert.True(mthdUI.Join(20000), "プログラムが終了しない")
+        画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(1))
+        Assert.True(終了待ち(), "プログラムが終了しない")
     End Sub
+
+    Public Function 終了待ち() As Boolean
+        Return mthdUI.Join(20000)
+    End Function
+
 
     ''' <summary>画面のスレッドで処理を実行して結果を返す</summary>
     Public Function 画面(Of T)(ByVal fnc As Func(Of T)) As T
-        Return CType(gFrmプリント範囲.Invoke(fnc), T)
+        Dim r As T
+        画面(Sub() r = fnc())
+        Return r
     End Function
 
     Public Sub 画面(ByVal act As Action)
-        gFrmプリント範囲.Invoke(act)
+        Dim tsk As Tasks.Task = 画面送信(act)
+        If Not tsk.Wait(60000) Then Throw New TimeoutException("画面の処理が終わらない")
     End Sub
 
-    ''' <summary>モーダル画面を開く処理を画面のスレッドへ送り、戻りを待たない</summary>
-    Public Function 画面送信(ByVal act As Action) As IAsyncResult
-        Return gFrmプリント範囲.BeginInvoke(act)
+    ''' <summary>画面のスレッドへ処理を送り、終わりを待たない（モーダル画面を開く処理など）。終わりは .Wait() で待つ</summary>
+    Public Function 画面送信(ByVal act As Action) As Tasks.Task
+        Dim tcs As New Tasks.TaskCompletionSource(Of Boolean)
+        mqueAct.Enqueue(Sub()
+                            Try
+                                act() : tcs.SetResult(True)
+                            Catch ex As Exception
+                                tcs.SetException(ex)
+                            End Try
+                        End Sub)
+        Return tcs.Task
     End Function
 
     ''' <summary>非公開メンバーの呼出し（メソッドまたはフィールド）</summary>
