@@ -26,11 +26,11 @@ Public Module 試験共通
                 gFrmプリント範囲 = New Frmプリント範囲
                 gdtbMain = New DataTable : mcnnMate = New System.Data.OracleClient.OracleConnection
                 gfrmMain = New mFrmTS0807()
-                ' 試験からの操作は、画面スレッドのタイマーで取り出して実行する（モーダル画面の間も動く）
+                ' 試験からの操作は、画面スレッドのタイマーで取り出し、メッセージとして実行する（モーダル画面の間も動く）
                 Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
                 AddHandler tmr.Tick, Sub()
                                          Dim act As Action = Nothing
-                                         While mqueAct.TryDequeue(act) : act() : End While
+                                         While mqueAct.TryDequeue(act) : gfrmMain.BeginInvoke(act) : End While
                                      End Sub
                 tmr.Start()
                 evt.Set()

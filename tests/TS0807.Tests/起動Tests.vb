@@ -49,7 +49,7 @@ Public Class 起動Tests
         File.WriteAllText(mstr画面定義, "<XmlData><Xmlタイトル>壊れ</XmlData>")
         Try
             起動(False)
-            待つ(Function() 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) Not TypeOf f Is mFrmTS0807)))
+            待つ(Function() 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType().Name = "MessageBoxForm")))
             キー("Return")
             Assert.True(終了待ち())
             Assert.Null(gFrmプリント範囲)     'FormClosed まで済んで終了した
