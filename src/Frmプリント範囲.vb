@@ -31,7 +31,7 @@ Public Class Frmプリント範囲
     Public gudtラジオボックス項目Data() As ボックス項目Data
     Public gudt項目Data() As 項目Data
 
-    Public WithEvents CntHP As New mCntHP
+    Public CntHP As New mCntHP
     Public WithEvents CntFP As New mCntFP
 
     Public txt店舗From, txt店舗To, txt年月From, txt年月To, txt日付From, txt日付To, txt大分類From, txt大分類To,
@@ -46,7 +46,7 @@ Public Class Frmプリント範囲
 
     '項目番号（1-15）で引く配列
     Private mtxtFrom(), mtxtTo() As NnsTextBox.NnsTextBox
-    Private mlbl(15), mlblKara(15), mlblNote(15) As Label
+    Private mlbl(), mlblKara(15), mlblNote(15) As Label
     Private mgbx(5) As GroupBox                 '1-2:チェック 3-5:ラジオ
     Private mbtn(5)() As ButtonBase
 #End Region

@@ -14,12 +14,6 @@ Public Class プリント範囲Tests
         Thread.Sleep(300)
     End Sub
 
-    ''' <summary>画面の Load（項目の配置）が済むまで待つ（Load が gcntFP を自分の CntFP にする）</summary>
-    Private Shared Sub 表示待ち()
-        待つ(Function() 画面(Function() gcntFP Is gFrmプリント範囲.CntFP))
-        Thread.Sleep(500)
-    End Sub
-
     Private Shared Function 担当者画面あり() As Boolean
         Return 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text = "担当者変更"))
     End Function
@@ -41,7 +35,6 @@ Public Class プリント範囲Tests
         Dim bytBack() As Byte = File.ReadAllBytes(strIni)
         Try
             起動()
-            表示待ち()
             Dim strMsg91 As String = 画面(Function() If(gobjCommDB.FncGET_MSG(91, 91), gobjCommDB.mstrMsg_1, "?"))
 
             担当者入力("2")
@@ -61,34 +54,12 @@ Public Class プリント範囲Tests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' 起動引数を strCommand として本来の Main と同じく起動し（Load の後、Shown の前に引数の解析を通し直す）、
-    ''' プリント条件の選択（取引有のみ, 全て, 期間指定）を読んで F1 で終える
-    ''' </summary>
+    ''' <summary>起動引数 strCommand で起動し、プリント条件の選択（取引有のみ, 全て, 期間指定）を読んで F1 で終える</summary>
     Private Shared Function プリント条件(ByVal strCommand As String) As Boolean()
         終了()
-        gudtラジオボックス項目Data(2) = New ボックス項目Data      '前回の起動で立てた選択を消す
-        Dim thd As New Thread(
-            Sub()
-                gobjCommDB = New cls共通.mCls共通DB : gobjTenpo = New cls共通.mCls店舗
-                gobjBumon = New cls共通.mCls部門 : gobjSiire = New cls共通.mCls仕入先
-                gobjSname = New cls共通.mCls社員 : gobjSystm = New cls共通.mClsシステム
-                gFrmMs_Get = New FrmMs_Get : gFrm買掛売掛明細 = New Frm買掛売掛明細
-                gFrmプリント範囲 = New Frmプリント範囲
-                gdtbMain = New DataTable : mcnnMate = New System.Data.OracleClient.OracleConnection
-                gfrmMain = New mFrmTS0807()
-                AddHandler gfrmMain.Load, Sub() 呼出(gfrmMain, "subＣｏｍｍａｎｄ項目定義変換処理", New Object() {Split(strCommand, ",")})
-                Application.Run(gfrmMain)
-            End Sub)
-        thd.SetApartmentState(ApartmentState.STA)
-        thd.IsBackground = True
-        thd.Start()
-        待つ(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.IsHandleCreated AndAlso
-                       CBool(gFrmプリント範囲.Invoke(Function() gcntFP Is gFrmプリント範囲.CntFP)))
-        Dim blnChk() As Boolean = CType(gFrmプリント範囲.Invoke(
-            Function() New Boolean() {gFrmプリント範囲.rbn2_1.Checked, gFrmプリント範囲.rbn2_2.Checked, gFrmプリント範囲.rbn2_6.Checked}), Boolean())
-        gFrmプリント範囲.BeginInvoke(New Action(Sub() gfrmMain.gFrmプリント範囲_Out(1)))
-        Assert.True(thd.Join(20000), "プログラムが終了しない")
+        起動(strCommand:=strCommand)
+        Dim blnChk() As Boolean = 画面(Function() New Boolean() {gFrmプリント範囲.rbn2_1.Checked, gFrmプリント範囲.rbn2_2.Checked, gFrmプリント範囲.rbn2_6.Checked})
+        終了()
         Return blnChk
     End Function
 
@@ -102,7 +73,6 @@ Public Class プリント範囲Tests
     <Fact>
     Public Sub 店舗コードは5バイトを超えて入力できない()
         起動()
-        表示待ち()
         クリック(240, 135)          '店舗コード（From）
         キー("ctrl+a", "BackSpace")
         入力("1234567")

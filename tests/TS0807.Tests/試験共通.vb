@@ -12,8 +12,11 @@ Public Module 試験共通
     Private mqueAct As New Concurrent.ConcurrentQueue(Of Action)
     Public gfrmMain As mFrmTS0807
 
-    ''' <summary>プログラムを起動し、プリント範囲画面が表示されるまで待つ（起動済みなら何もしない）</summary>
-    Public Sub 起動(Optional ByVal blnDialog As Boolean = True)
+    ''' <summary>
+    ''' プログラムを起動し、プリント範囲画面が表示されるまで待つ（起動済みなら何もしない）。
+    ''' strCommand は起動引数として Load の引数解析の後に解析し直す（試験の起動引数の代わり）。
+    ''' </summary>
+    Public Sub 起動(Optional ByVal blnDialog As Boolean = True, Optional ByVal strCommand As String = Nothing)
         If mthdUI IsNot Nothing AndAlso mthdUI.IsAlive Then Exit Sub
         Dim evt As New ManualResetEventSlim
         mthdUI = New Thread(
@@ -25,7 +28,10 @@ Public Module 試験共通
                 gFrmMs_Get = New FrmMs_Get : gFrm買掛売掛明細 = New Frm買掛売掛明細
                 gFrmプリント範囲 = New Frmプリント範囲
                 gdtbMain = New DataTable : mcnnMate = New System.Data.OracleClient.OracleConnection
+                gudtCommandData = New CommandData(5) {} : gudt項目Data = New 項目Data(15) {}
+                gudtチェックボックス項目Data = New ボックス項目Data(2) {} : gudtラジオボックス項目Data = New ボックス項目Data(3) {}
                 gfrmMain = New mFrmTS0807()
+                If strCommand IsNot Nothing Then AddHandler gfrmMain.Load, Sub() 呼出(gfrmMain, "subＣｏｍｍａｎｄ項目定義変換処理", New Object() {Split(strCommand, ",")})
                 ' 試験からの操作は、画面スレッドのタイマーで取り出し、メッセージとして実行する（モーダル画面の間も動く）
                 Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
                 AddHandler tmr.Tick, Sub()
@@ -41,7 +47,7 @@ Public Module 試験共通
         mthdUI.IsBackground = True
         mthdUI.Start()
         evt.Wait()
-        If blnDialog Then 待つ(Function() 画面(Function() gFrmプリント範囲.Visible))
+        If blnDialog Then 待つ(Function() 画面(Function() gFrmプリント範囲.Visible AndAlso gcntFP Is gFrmプリント範囲.CntFP))     '画面の Load 済み
     End Sub
 
     ''' <summary>F1（終了）を押し、プログラムの終了を待つ</summary>
