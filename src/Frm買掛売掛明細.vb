@@ -44,7 +44,7 @@ Public Class Frm買掛売掛明細
     '基本項目の列名（出力列は "G" & 列名）
     Private ReadOnly mstr基本列() As String = {"", "HIZUKE", "TENPO", "SIIRE"}
 
-    Private WithEvents lbl処理 As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
+    Private lbl処理 As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
 
     Public Sub New()
         Me.Text = "買掛売掛明細"
@@ -84,6 +84,7 @@ Public Class Frm買掛売掛明細
         lbl処理.Text = "仕入先 " & gPara基本(3).lngFrom & " の伝票を集計しています…" & vbCrLf & _
             Format(gPara基本(1).lngFrom, "0000/00/00") & " ～ " & Format(gPara基本(1).lngTo, "0000/00/00")
         Me.BeginInvoke(New MethodInvoker(Sub()
+                                             Application.DoEvents()      '進捗の文字を描いてから
                                              sub問合せ()
                                              Me.Close()
                                          End Sub))
