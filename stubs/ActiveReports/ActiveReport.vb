@@ -161,7 +161,7 @@ Namespace DataDynamics.ActiveReports
             Document.Pages.Add(mPage)
             msngY = msngMarginT
             Dim ph = mlstSection.OfType(Of PageHeader)().FirstOrDefault()
-            If ph IsNot Nothing Then subBind(ph, 0, -1) : ph.subFormat() : subRender(ph)
+            If ph IsNot Nothing Then subBind(ph, 0, -1) : subRender(ph)
             For Each h In mlstActive.Where(Function(x) x.RepeatOnPage)
                 subBind(h, 0, -1) : subRender(h)
             Next
@@ -172,7 +172,7 @@ Namespace DataDynamics.ActiveReports
             Dim pf = fncPageFooter()
             If pf Is Nothing Then Exit Sub
             msngY = msngPaperH - msngMarginB - pf.Height
-            subBind(pf, 0, -1) : pf.subFormat() : subRender(pf)
+            subBind(pf, 0, -1) : subRender(pf)
         End Sub
 
         ''' <summary>セクションを1つ出力する（intFrom～intTo は小計の対象レコード）</summary>

@@ -76,7 +76,6 @@ Namespace DataDynamics.ActiveReports
         Inherits ARControl
         Public SummaryType As SummaryType
         Public SummaryRunning As SummaryRunning
-        Public SummaryGroup As String = ""
         Public OutputFormat As String = ""
     End Class
 

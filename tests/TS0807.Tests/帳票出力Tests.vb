@@ -39,10 +39,10 @@ Public Class 帳票出力Tests
         Directory.Delete(mstrDir, True)
     End Sub
 
-    ''' <summary>ページの文字を行（同じ高さ）ごとに左から空白でつなぐ</summary>
+    ''' <summary>ページの文字を行（同じ高さ）ごとに左から空白 1 つでつなぐ</summary>
     Private Shared Function 行(ByVal pg As Page) As String()
         Return pg.Items.Where(Function(x) x.Kind = 0 AndAlso x.Text <> "").GroupBy(Function(x) Math.Round(x.Rect.Top, 3)).OrderBy(Function(g) g.Key).
-            Select(Function(g) String.Join(" ", g.OrderBy(Function(x) x.Rect.Left).Select(Function(x) x.Text))).ToArray()
+            Select(Function(g) String.Join(" ", g.OrderBy(Function(x) x.Rect.Left).Select(Function(x) x.Text.Trim()))).ToArray()
     End Function
 
     Private Shared Function メッセージ(ByVal intNo As Integer) As String
@@ -50,33 +50,38 @@ Public Class 帳票出力Tests
     End Function
 
     Private Shared Function ページ数(ByVal strFile As String) As Integer
-        Using p As Process = Process.Start(New ProcessStartInfo("pdfinfo", strFile) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Return CInt(p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.None).First(Function(s) s.StartsWith("Pages:")).Substring(6))
+        Using p As Process = Process.Start(New ProcessStartInfo("pdfinfo", strFile) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim str As String = p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.None).FirstOrDefault(Function(s) s.StartsWith("Pages:"))
+            Return If(str Is Nothing, 0, CInt(str.Substring(6)))      '書込み中は 0
         End Using
     End Function
 
-    ''' <summary>帳票出力画面が開いて帳票を作り終えるまで待つ</summary>
-    Private Shared Function 帳票画面() As mFrmRptPrint
-        Dim frm As mFrmRptPrint = Nothing
-        待つ(Function() 画面(Function()
-                               frm = Application.OpenForms.OfType(Of mFrmRptPrint)().FirstOrDefault()
-                               Return frm IsNot Nothing AndAlso frm.Controls(0).Controls.Count > 0
-                           End Function), 60000)
-        Return frm
+    ''' <summary>開いている画面（画面のスレッドはモーダル画面の中にいるため、ここから読む）</summary>
+    Private Shared Function 開いた画面(Of T As Form)(ByVal fnc As Func(Of T, Boolean)) As T
+        Try
+            Return Application.OpenForms.OfType(Of T)().FirstOrDefault(fnc)
+        Catch ex As InvalidOperationException
+            Return Nothing
+        End Try
     End Function
 
     <Fact>
     Public Sub F5_プレビューに店舗ごとのページと店舗合計()
         Dim intSEQ As Integer = 画面(Function() gobjCommDB.mintPrintSEQ_999)
-        Dim ar As IAsyncResult = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(5))
-        Dim frm As mFrmRptPrint = 帳票画面()
+        Dim tsk As Threading.Tasks.Task = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(5))
+        Dim frm As mFrmRptPrint = Nothing
+        待つ(Function()
+               'ビューアーに全ページが並ぶまで
+               frm = 開いた画面(Of mFrmRptPrint)(Function(f) f.mRpt IsNot Nothing AndAlso f.Controls(0).Controls.Count > 0 AndAlso
+                                                          f.Controls(0).Controls.Count = f.mRpt.Document.Pages.Count)
+               Return frm IsNot Nothing
+           End Function, 60000)
         Dim doc As Document = frm.mRpt.Document
         Assert.Equal(4, doc.Pages.Count)
-        Assert.Equal(4, 画面(Function() frm.Controls(0).Controls.Count))     'ビューアーに 4 ページ
-        Assert.Equal((intSEQ + 1).ToString(), 画面(Function() gobjCommDB.Xml初期設定.XmlPrintNo))
+        Assert.Equal((intSEQ + 1).ToString(), gobjCommDB.Xml初期設定.XmlPrintNo)
         Dim str1() As String = 行(doc.Pages(0)), str4() As String = 行(doc.Pages(3))
-        Assert.StartsWith("ＰＧＭ－ＩＤ： TS0807 " & 画面(Function() gHeaderTitle) & " 印字日時 : ", str1(0))
-        Assert.Equal("バージョン： " & 画面(Function() gstrVER) & " ページ： 1 ／ 4", str1(1))
+        Assert.StartsWith("ＰＧＭ－ＩＤ： TS0807 " & gHeaderTitle & " 印字日時 : ", str1(0))
+        Assert.Equal("バージョン： " & gstrVER & " ページ： 1 ／ 4", str1(1))
         Assert.Equal("ＳＥＱ： " & (intSEQ + 1), str1(2))
         Assert.StartsWith("店舗コード: 0 ～ 99999 出力順", str1(3))
         Assert.StartsWith("基準日付 2026/12/01 ～ 2026/12/15 プリント条件", str1(4))
@@ -89,15 +94,14 @@ Public Class 帳票出力Tests
         Assert.Equal(mstr店舗合計, str4.Skip(8))
         Assert.Equal(11, doc.Bookmarks.Count)
         Assert.Equal("(店舗：)店舗合計\(仕入先：1004)カトウ商事", doc.Bookmarks.Last)
-        画面(Sub() frm.Close())
-        Assert.True(ar.AsyncWaitHandle.WaitOne(20000))
+        frm.Invoke(New Action(AddressOf frm.Close))
+        Assert.True(tsk.Wait(20000))
     End Sub
 
     <Fact>
     Public Sub F6_即印字で既定のプリンターへ4ページ()
         Dim strOld() As String = If(Directory.Exists(mstrCupsDir), Directory.GetFiles(mstrCupsDir), {})
-        Dim ar As IAsyncResult = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(6))
-        Assert.True(ar.AsyncWaitHandle.WaitOne(60000))
+        Assert.True(画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(6)).Wait(60000))
         Assert.Equal(メッセージ(25), 画面(Function() gFrmプリント範囲.CntFP.mcntFPstrMsg))
         Dim strNew As String = Nothing
         待つ(Function()
@@ -109,8 +113,8 @@ Public Class 帳票出力Tests
 
     ''' <summary>F7 の保存ダイアログにファイル名を打って Return（Nothing なら Escape）</summary>
     Private Sub F7(ByVal strName As String)
-        Dim ar As IAsyncResult = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(7))
-        待つ(Function() 画面(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text.EndsWith("ＰＤＦ書出し"))), 60000)
+        Dim tsk As Threading.Tasks.Task = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(7))
+        待つ(Function() 開いた画面(Of Form)(Function(f) f.Text.EndsWith("ＰＤＦ書出し")) IsNot Nothing, 60000)
         Threading.Thread.Sleep(1000)
         If strName Is Nothing Then
             キー("Escape")
@@ -118,7 +122,7 @@ Public Class 帳票出力Tests
             入力(strName)
             キー("Return")
         End If
-        Assert.True(ar.AsyncWaitHandle.WaitOne(60000), "PDF 出力が終わらない")
+        Assert.True(tsk.Wait(60000), "PDF 出力が終わらない")
     End Sub
 
     <Fact>
