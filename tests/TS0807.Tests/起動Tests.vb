@@ -53,6 +53,7 @@ Public Class 起動Tests
             画面(Sub() Application.OpenForms.Cast(Of Form).First(Function(f) f.GetType().Name = "MessageBoxForm").Close())     'OK を押す代わり
             Assert.True(終了待ち())
             Assert.Null(gFrmプリント範囲)     'FormClosed まで済んで終了した
+            gfrmMain.Dispose()     'Load で閉じたフォームは Mono の OpenForms に残るため、後の試験のために外す
         Finally
             File.Delete(mstr画面定義)
         End Try
