@@ -39,26 +39,12 @@ Public Class CSV出力Tests
     ''' <summary>F8 の書出しを始め、保存ダイアログにファイル名を打って Return（Nothing なら Escape）</summary>
     Private Shared Sub CSV書出(ByVal strName As String, Optional ByVal strMsg開始 As String = Nothing)
         Dim tsk As Threading.Tasks.Task = 画面送信(Sub() 呼出(gfrmMain, "subＣＳＶ書出処理"))
-        ' 画面のスレッドはダイアログの中にいるため、開いたかどうかと表示中のメッセージはここから読む
-        待つ(Function() ダイアログ表示中())
-        Threading.Thread.Sleep(1000)
+        ' 画面のスレッドはダイアログの中にいるため、表示中のメッセージはここから読む
+        保存ダイアログ待ち("ＣＳＶ書出し")
         If strMsg開始 IsNot Nothing Then Assert.Equal(strMsg開始, gFrmプリント範囲.CntFP.mcntFPstrMsg)
-        If strName Is Nothing Then
-            キー("Escape")
-        Else
-            入力(strName)
-            キー("Return")
-        End If
+        保存ダイアログ入力(strName)
         Assert.True(tsk.Wait(20000), "保存ダイアログが閉じない")
     End Sub
-
-    Private Shared Function ダイアログ表示中() As Boolean
-        Try
-            Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.Text.EndsWith("ＣＳＶ書出し"))
-        Catch ex As InvalidOperationException
-            Return False
-        End Try
-    End Function
 
     <Fact>
     Public Sub F8_前回フォルダに集計表を書き出す()

@@ -56,15 +56,6 @@ Public Class 帳票出力Tests
         End Using
     End Function
 
-    ''' <summary>開いている画面（画面のスレッドはモーダル画面の中にいるため、ここから読む）</summary>
-    Private Shared Function 開いた画面(Of T As Form)(ByVal fnc As Func(Of T, Boolean)) As T
-        Try
-            Return Application.OpenForms.OfType(Of T)().FirstOrDefault(fnc)
-        Catch ex As InvalidOperationException
-            Return Nothing
-        End Try
-    End Function
-
     <Fact>
     Public Sub F5_プレビューに店舗ごとのページと店舗合計()
         Dim intSEQ As Integer = 画面(Function() gobjCommDB.mintPrintSEQ_999)
@@ -114,14 +105,8 @@ Public Class 帳票出力Tests
     ''' <summary>F7 の保存ダイアログにファイル名を打って Return（Nothing なら Escape）</summary>
     Private Sub F7(ByVal strName As String)
         Dim tsk As Threading.Tasks.Task = 画面送信(Sub() gfrmMain.gFrmプリント範囲_Out(7))
-        待つ(Function() 開いた画面(Of Form)(Function(f) f.Text.EndsWith("ＰＤＦ書出し")) IsNot Nothing, 60000)
-        Threading.Thread.Sleep(1000)
-        If strName Is Nothing Then
-            キー("Escape")
-        Else
-            入力(strName)
-            キー("Return")
-        End If
+        保存ダイアログ待ち("ＰＤＦ書出し")
+        保存ダイアログ入力(strName)
         Assert.True(tsk.Wait(60000), "PDF 出力が終わらない")
     End Sub
 

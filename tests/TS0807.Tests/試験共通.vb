@@ -111,6 +111,31 @@ Public Module 試験共通
         Thread.Sleep(300)
     End Sub
 
+    ''' <summary>開いている画面を試験のスレッドから探す（画面のスレッドがモーダル画面の中にいる間に使う）</summary>
+    Public Function 開いた画面(Of T As Form)(ByVal fnc As Func(Of T, Boolean)) As T
+        Try
+            Return Application.OpenForms.OfType(Of T)().FirstOrDefault(fnc)
+        Catch ex As InvalidOperationException      '一覧が変わっている最中
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>題名が strTitle で終わる保存ダイアログが開くまで待つ</summary>
+    Public Sub 保存ダイアログ待ち(ByVal strTitle As String)
+        待つ(Function() 開いた画面(Of Form)(Function(f) f.Text.EndsWith(strTitle)) IsNot Nothing, 60000)
+        Thread.Sleep(1000)
+    End Sub
+
+    ''' <summary>保存ダイアログにファイル名を打って Return（Nothing なら Escape で取消）</summary>
+    Public Sub 保存ダイアログ入力(ByVal strName As String)
+        If strName Is Nothing Then
+            キー("Escape")
+        Else
+            入力(strName)
+            キー("Return")
+        End If
+    End Sub
+
     ''' <summary>条件が成り立つまで待つ（20 秒で失敗）</summary>
     Public Sub 待つ(ByVal fnc As Func(Of Boolean), Optional ByVal intMs As Integer = 20000)
         Dim dtm As Date = Now.AddMilliseconds(intMs)
