@@ -1547,6 +1547,7 @@ Public Class mFrmTS0807
                 Case 17 '設定
                     Flm設定 = New FrmTS0807_設定
                     Flm設定.ShowDialog()
+                    Flm設定.Dispose()
                     Flm設定 = Nothing
 
                     .CntFP.cntsubFP_Disp(1)
@@ -1567,6 +1568,7 @@ Public Class mFrmTS0807
                             ' here, 2 for immediate print and 3 for PDF below.
                             gintPrintType = 1
                             frm.ShowDialog()
+                            frm.Dispose()
                             frm = Nothing
 
                         Else
@@ -1595,6 +1597,7 @@ Public Class mFrmTS0807
 
                             gintPrintType = 2
                             frm.ShowDialog()
+                            frm.Dispose()
                             frm = Nothing
 
                             With gobjCommDB
@@ -1634,6 +1637,7 @@ Public Class mFrmTS0807
                             If intZ = 0 Then      'ＰＤＦファイル作成が成功していれば
                                 gintPrintType = 3
                                 frm.ShowDialog()
+                                frm.Dispose()
                                 frm = Nothing
                             End If
                             With gobjCommDB
@@ -2013,8 +2017,11 @@ Public Class mFrmTS0807
                 ' recompute ZAN. Each query also refills gudtOutTable_1, so each fold has to run
                 ' right after its own query.
                 sub前残高取得(intI)
-                sub伝票合計取得(intI)
-                sub伝票年取得(intI)
+                If mdecRec_Cnt > 0 Then sub伝票合計取得(intI)
+                If mdecRec_Cnt > 0 Then sub伝票年取得(intI)
+                ' A failed query clears mdecRec_Cnt in subErr_Syori. The run stops there, so no
+                ' output is made with that supplier's totals missing.
+                If mdecRec_Cnt = 0 Then Exit For
 
             Next intI
 
@@ -2170,7 +2177,7 @@ Public Class mFrmTS0807
 
             .ShowDialog()
 
-            ' On cancel the fold is skipped, so this query adds nothing for this supplier.
+            ' On cancel the fold is skipped and the count is cleared, which stops the supplier loop.
             If .gblnCancel = True Then
                 subErr_Syori()
                 Exit Sub

@@ -103,6 +103,35 @@ Public Class 問合せTests
         Assert.False(fncチェック("0", True, False, strSiire:="2000-2999"))
         Assert.Equal(0D, CDec(画面(Function() 呼出(gfrmMain, "mdecRec_Cnt"))))
     End Sub
+
+    ' 最初の仕入先の前残の問合せが取り消される（別の接続が SITZT を止めている間に管理者が取消）→ 問合せ失敗・エラー・
+    ' メッセージ 15 の 3 つを表示して中止し、件数 0（その仕入先の抜けた出力は作らない）
+    <Fact>
+    Public Sub 問合せ失敗で中止()
+        Assert.True(fncチェック("0", True, False))
+        Dim intBox As Integer = 0
+        Dim cnn As New System.Data.OracleClient.OracleConnection(画面(Function() gobjCommDB.Xml初期設定.Xmlオラクル))
+        Try
+            cnn.Open()
+            Dim fnc As Func(Of String, Object) = Function(strSql) New System.Data.OracleClient.OracleCommand(strSql, cnn).ExecuteScalar()
+            fnc("BEGIN") : fnc("LOCK TABLE SITZT IN ACCESS EXCLUSIVE MODE")
+            Dim tsk As Threading.Tasks.Task = 画面送信(Sub() 呼出(gfrmMain, "sub問合せ実行処理"))
+            待つ(Function() CLng(fnc("SELECT COUNT(*) FROM pg_locks WHERE NOT granted")) > 0)
+            fnc("SELECT pg_cancel_backend(pid) FROM pg_locks WHERE NOT granted") : fnc("COMMIT")
+            Do Until tsk.Wait(500)
+                画面(Sub()
+                       For Each frm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                           intBox += 1 : frm.Close()       'OK を押す代わり
+                       Next
+                   End Sub)
+            Loop
+        Finally
+            cnn.Close()
+        End Try
+        Assert.Equal(3, intBox)
+        Assert.Equal(0D, CDec(画面(Function() 呼出(gfrmMain, "mdecRec_Cnt"))))
+        終了()     '閉じたメッセージ画面は、プログラムの終了と共に片付ける
+    End Sub
 End Class
 
 Public Class 年度初めTests
