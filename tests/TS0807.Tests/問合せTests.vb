@@ -119,11 +119,7 @@ Public Class 問合せTests
             待つ(Function() CLng(fnc("SELECT COUNT(*) FROM pg_locks WHERE NOT granted")) > 0)
             fnc("SELECT pg_cancel_backend(pid) FROM pg_locks WHERE NOT granted") : fnc("COMMIT")
             Do Until tsk.Wait(500)
-                画面(Sub()
-                       For Each frm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                           intBox += 1 : frm.Close()       'OK を押す代わり
-                       Next
-                   End Sub)
+                intBox += メッセージ画面を閉じる()
             Loop
         Finally
             cnn.Close()

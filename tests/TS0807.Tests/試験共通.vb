@@ -120,6 +120,15 @@ Public Module 試験共通
         End Try
     End Function
 
+    ''' <summary>開いているメッセージ画面（MsgBox）を画面のスレッドで閉じ（OK を押す代わり）、閉じた数を返す</summary>
+    Public Function メッセージ画面を閉じる() As Integer
+        Return 画面(Function()
+                      Dim frms As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                      frms.ForEach(Sub(f) f.Close())
+                      Return frms.Count
+                  End Function)
+    End Function
+
     ''' <summary>題名が strTitle で終わる保存ダイアログが開くまで待つ</summary>
     Public Sub 保存ダイアログ待ち(ByVal strTitle As String)
         待つ(Function() 開いた画面(Of Form)(Function(f) f.Text.EndsWith(strTitle)) IsNot Nothing, 60000)

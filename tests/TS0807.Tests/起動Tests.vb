@@ -49,8 +49,7 @@ Public Class 起動Tests
         File.WriteAllText(mstr画面定義, "<XmlData><Xmlタイトル>壊れ</XmlData>")
         Try
             起動(False)
-            待つ(Function() 画面(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")) IsNot Nothing)
-            画面(Sub() Application.OpenForms.Cast(Of Form).First(Function(f) f.GetType().Name = "MessageBoxForm").Close())     'OK を押す代わり
+            待つ(Function() メッセージ画面を閉じる() > 0)
             Assert.True(終了待ち())
             Assert.Null(gFrmプリント範囲)     'FormClosed まで済んで終了した
             gfrmMain.Dispose()     'Load で閉じたフォームは Mono の OpenForms に残るため、後の試験のために外す
