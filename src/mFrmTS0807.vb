@@ -55,10 +55,6 @@ Public Class mFrmTS0807
     Private Const C_締日 As Integer = 16
 
 
-    ''' <summary>
-    ''' These values double as field indexes in the converters and as message numbers passed to
-    ''' FncGET_MSG, so renumbering them changes both.
-    ''' </summary>
     Private Const C_店舗F As Integer = 1
     Private Const C_年月F As Integer = 3
     Private Const C_日付F As Integer = 5
@@ -427,7 +423,7 @@ Public Class mFrmTS0807
             .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             'Variables(配列のボタン制御と、コマンドボタンのファンクションキーの表示を制御します。）
-            For i = 1 To C_クラスT
+            For i = 1 To 24
                 .Fkey(i) = .CntFP.mcntFPintF_FUNC(i)
             Next i
 
@@ -436,9 +432,8 @@ Public Class mFrmTS0807
 
             .mblnChk_Cancel = False
 
-            ' C_ヘッダー4 + 4 is slot 8, so this replaces the operator number set above with a
-            ' five-digit zero-padded one.
-            .CntHP.mcntHP_NAME(C_ヘッダー4 + 4) = Format(glngIni担当者, "00000")
+            ' Replaces the operator number set above with a five-digit zero-padded one.
+            .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
             .CntHP.mcntHP_Disp()
 
             ' These keys are enabled here regardless of the flags set above.
@@ -781,39 +776,37 @@ Public Class mFrmTS0807
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
         '帳票ヘッダー項目クラスへの転送
         With gudt帳票ヘッダー項目Data(intI)
-            .mstrHeaderNm1 = strData(C_店舗)
-            .mstrHeaderNm2 = strData(C_年月)
-            .mstrHeaderNm3 = strData(C_日付)
-            .mstrHeaderNm4 = strData(C_大分)
-            .mstrHeaderNm5 = strData(C_分類)
-            .mstrHeaderNm6 = strData(C_部門)
-            .mstrHeaderNm7 = strData(C_仕入先)
-            .mstrHeaderNm8 = strData(C_メーカー)
-            .mstrHeaderNm9 = strData(C_商品)
-            .mstrHeaderNm10 = strData(C_得意先)
-            .mstrHeaderNm11 = strData(C_担当者)
-            .mstrHeaderNm12 = strData(C_クラス)
-            .mstrHeaderNm13 = strData(C_委託)
-            .mstrHeaderNm14 = strData(C_レポート)
-            .mstrHeaderNm15 = strData(C_レジ)
+            .mstrHeaderNm1 = strData(1)
+            .mstrHeaderNm2 = strData(2)
+            .mstrHeaderNm3 = strData(3)
+            .mstrHeaderNm4 = strData(4)
+            .mstrHeaderNm5 = strData(5)
+            .mstrHeaderNm6 = strData(6)
+            .mstrHeaderNm7 = strData(7)
+            .mstrHeaderNm8 = strData(8)
+            .mstrHeaderNm9 = strData(9)
+            .mstrHeaderNm10 = strData(10)
+            .mstrHeaderNm11 = strData(11)
+            .mstrHeaderNm12 = strData(12)
+            .mstrHeaderNm13 = strData(13)
+            .mstrHeaderNm14 = strData(14)
+            .mstrHeaderNm15 = strData(15)
 
             .mstrHeaderNm16 = strData(16)
             .mstrHeaderNm17 = strData(17)
-            ' C_商品T to C_レジT are used here only as the numbers 18 to 30. Changing those constants
-            ' would move which field lands in each member.
-            .mstrHeaderNm18 = strData(C_商品T)
-            .mstrHeaderNm19 = strData(C_得意先F)
-            .mstrHeaderNm20 = strData(C_得意先T)
-            .mstrHeaderNm21 = strData(C_担当者F)
-            .mstrHeaderNm22 = strData(C_担当者T)
-            .mstrHeaderNm23 = strData(C_クラスF)
-            .mstrHeaderNm24 = strData(C_クラスT)
-            .mstrHeaderNm25 = strData(C_委託F)
-            .mstrHeaderNm26 = strData(C_委託T)
-            .mstrHeaderNm27 = strData(C_レポートF)
-            .mstrHeaderNm28 = strData(C_レポートT)
-            .mstrHeaderNm29 = strData(C_レジF)
-            .mstrHeaderNm30 = strData(C_レジT)
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
 
         End With
     End Sub
@@ -841,19 +834,19 @@ Public Class mFrmTS0807
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
         End With
     End Sub
 
@@ -877,19 +870,19 @@ Public Class mFrmTS0807
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
         End With
     End Sub
 
@@ -916,7 +909,7 @@ Public Class mFrmTS0807
             .mintNnsMaxByte = strData(15)
             .mintCopyFlag = strData(16)
             .mstrMemo1 = strData(17)
-            .mstrMemo2 = strData(C_商品T)
+            .mstrMemo2 = strData(18)
         End With
     End Sub
 
@@ -976,7 +969,7 @@ Public Class mFrmTS0807
         Dim strFullPath As String = ""
 
         With gobjCommDB
-            If .FncGET_MSG(C_委託T, C_委託T) = True Then
+            If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
@@ -1011,7 +1004,7 @@ Public Class mFrmTS0807
             If fncCSV_Write_Head() = True Then                                  'ヘッダー部の作成（ヘッダー部のタイトル翻訳）
                 If fncCSV_Write_Item() = True Then                              'ボデー部の作成（OCI関数にて1レコードごとに代入）
                     With gobjCommDB
-                        If .FncGET_MSG(C_レポートF, C_レポートF) = True Then
+                        If .FncGET_MSG(27, 27) = True Then
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                         End If
                     End With
@@ -1024,21 +1017,21 @@ Public Class mFrmTS0807
             End If
         ElseIf intstatus = 1 Then
             With gobjCommDB
-                If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                If .FncGET_MSG(21, 21) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             End With
         ElseIf intstatus = 2 Then
             With gobjCommDB
-                If .FncGET_MSG(C_担当者T, C_担当者T) = True Then
+                If .FncGET_MSG(22, 22) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             End With
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -1061,7 +1054,7 @@ Public Class mFrmTS0807
 
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -1083,7 +1076,7 @@ Public Class mFrmTS0807
 
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -1101,14 +1094,14 @@ Public Class mFrmTS0807
         fncCSV_Write_Item = True
 
         'ProgessSet 2013.04.10 Ins Start
-        gFrmプリント範囲.CntFP.mcntFPintPbar(C_基本) = gdtbMain.Rows.Count
-        gFrmプリント範囲.CntFP.mcntFPintPbar(C_バラ) = intRowCnt
+        gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
+        gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRowCnt
         ';2013.04.10 Ins End
 
         For Each dROW In gdtbMain.Rows
             intRowCnt = intRowCnt + 1
 
-            gFrmプリント範囲.CntFP.mcntFPintPbar(C_バラ) = intRowCnt
+            gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRowCnt
 
 
             gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
@@ -1151,7 +1144,7 @@ Public Class mFrmTS0807
             ' Stops at the first failed row and returns False.
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strDispData) = False Then         'ボデー部の書き込み
                 With gobjCommDB
-                    If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                    If .FncGET_MSG(20, 20) = True Then
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
@@ -1586,7 +1579,7 @@ Public Class mFrmTS0807
                         If mdecRec_Cnt > 0 Then
 
                             With gobjCommDB
-                                If .FncGET_MSG(C_クラスT, C_クラスT) = True Then
+                                If .FncGET_MSG(24, 24) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -1600,7 +1593,7 @@ Public Class mFrmTS0807
                             frm = Nothing
 
                             With gobjCommDB
-                                If .FncGET_MSG(C_委託F, C_委託F) = True Then
+                                If .FncGET_MSG(25, 25) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -1622,7 +1615,7 @@ Public Class mFrmTS0807
                         If mdecRec_Cnt > 0 Then
                             'ProgessBar 2013.04.10 Ins Start
                             With gobjCommDB
-                                If .FncGET_MSG(C_レポートT, C_レポートT) = True Then
+                                If .FncGET_MSG(28, 28) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -1640,7 +1633,7 @@ Public Class mFrmTS0807
                                 frm = Nothing
                             End If
                             With gobjCommDB
-                                If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                                If .FncGET_MSG(29, 29) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
 
@@ -1923,7 +1916,7 @@ Public Class mFrmTS0807
         If intstatus = 0 Then            'ステータス
 
             With gobjCommDB
-                If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                If .FncGET_MSG(29, 29) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -1932,7 +1925,7 @@ Public Class mFrmTS0807
         ElseIf intstatus = 1 Then
 
             With gobjCommDB
-                If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                If .FncGET_MSG(21, 21) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -1941,7 +1934,7 @@ Public Class mFrmTS0807
         ElseIf intstatus = 2 Then
 
             With gobjCommDB
-                If .FncGET_MSG(C_クラスF, C_クラスF) = True Then
+                If .FncGET_MSG(23, 23) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -1949,7 +1942,7 @@ Public Class mFrmTS0807
         Else
             With gobjCommDB
 
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
@@ -2001,15 +1994,15 @@ Public Class mFrmTS0807
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             ';2013.04.10 Ins End
 
-            .CntFP.mcntFPintPbar(C_基本) = gSiire_Max
-            .CntFP.mcntFPintPbar(C_バラ) = 0
+            .CntFP.mcntFPintPbar(0) = gSiire_Max
+            .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
 
             gdtbMain.Clear()
 
             For intI = 0 To gSiire_Max - 1
 
-                .CntFP.mcntFPintPbar(C_バラ) = intI
+                .CntFP.mcntFPintPbar(1) = intI
                 .CntFP.cntsubFP_Disp(6)
 
                 ' The order matters. The carried balance must be in ZENZAN before the slip totals
@@ -2070,7 +2063,7 @@ Public Class mFrmTS0807
             '                        データ取得 Start
             '******************************************************************        
             'ProgressBar    Ins
-            .CntFP.mcntFPintPbar(C_バラ) = 0
+            .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
@@ -2088,7 +2081,7 @@ Public Class mFrmTS0807
                     .txt日付From.Focus()
                 End If
                 'ProgressBar 2013.04.10 Ins Start
-                .CntFP.mcntFPintPbar(C_バラ) = 0
+                .CntFP.mcntFPintPbar(1) = 0
                 .CntFP.cntsubFP_Disp(6)
                 ';2013.04.10 Ins End
             End If
@@ -2250,8 +2243,8 @@ Public Class mFrmTS0807
             .gPara明細(6).blnGetFlag = True                              '金額のみ取得
             .gPara明細(13).blnGetFlag = True                              '金額のみ取得
             .gPara明細(14).blnGetFlag = True                              '金額のみ取得
-            .gPara明細(C_レポートT).blnGetFlag = True                              '金額のみ取得
-            .gPara明細(C_担当者T).blnGetFlag = True                              '金額のみ取得
+            .gPara明細(28).blnGetFlag = True                              '金額のみ取得
+            .gPara明細(22).blnGetFlag = True                              '金額のみ取得
 
 
             .ShowDialog()
@@ -2339,9 +2332,9 @@ Public Class mFrmTS0807
             .gPara明細(2).blnGetFlag = True
             .gPara明細(3).blnGetFlag = True
             .gPara明細(4).blnGetFlag = True
-            .gPara明細(C_レポートT).blnGetFlag = True
-            .gPara明細(C_担当者T).blnGetFlag = True           '課題（年累を取得するため）
-            .gPara明細(C_クラスF).blnGetFlag = True           '課題（年累を取得するため）
+            .gPara明細(28).blnGetFlag = True
+            .gPara明細(22).blnGetFlag = True           '課題（年累を取得するため）
+            .gPara明細(23).blnGetFlag = True           '課題（年累を取得するため）
 
 
             .ShowDialog()
@@ -2390,7 +2383,7 @@ Public Class mFrmTS0807
         mdecRec_Cnt = 0
 
         With gFrmプリント範囲
-            .CntFP.mcntFPintPbar(C_バラ) = 0
+            .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
 
             .CntFP.mcntFPstrMsg = ""
