@@ -20,7 +20,7 @@ Public Class RptTS0807_Out
     ''' at that moment. The global table must be filled before New is called, and rows added later
     ''' are not printed. If gdtbMain is Nothing, the constructor throws.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbMain.Rows.Count '取得する最大レコード
+    Private mintDetailMax As Integer = gdtbMain.Rows.Count '取得する最大レコード
     Private mRow_Main As DataRow
 
 #Region "ActiveReport デザイナで生成されたコード"
@@ -356,19 +356,19 @@ Public Class RptTS0807_Out
         Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
 
         ' Element 0 receives the total row count and FetchData puts the running count into element
-        ' 1, so both refer to the same mintDitailMax rows.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        ' 1, so both refer to the same mintDetailMax rows.
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
 
-    Private Sub RptTS0807_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptTS0807_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         Dim Cnt_Column_Number As Integer = gdtbMain.Columns.Count
         Dim Cnt_Column As Integer = 0
 
         ' Once mintI reaches the row count the report ends. With an empty table the first call
         ' sets EOF and no detail is printed.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -441,15 +441,15 @@ Public Class RptTS0807_Out
         Detail.AddBookmark("(店舗：" & lblH_TENPO_CD.Text & ")" & lblH_TENPO_NM.Text & "\" & "(仕入先：" & txtSIIRECD.Text & ")" & txtSIIRENM.Text)
         ' Called once per detail format, so the shading alternates per printed row and carries on
         ' across stores and pages without resetting.
-        Call subChabgeColor()               '背景色変更処理
+        Call subChangeColor()               '背景色変更処理
 
     End Sub
 
     '------------------------------------------------------------------------------
-    'メソッド  　: subChabgeColor() 
+    'メソッド  　: subChangeColor() 
     '機能      　: セクションの色を変更する
     '------------------------------------------------------------------------------
-    Private Sub subChabgeColor()
+    Private Sub subChangeColor()
 
         ' New Color is Color.Empty, used here as the unshaded state.
         Dim RnColor As New Color

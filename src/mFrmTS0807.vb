@@ -348,12 +348,12 @@ Public Class mFrmTS0807
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
             .CntHP.mcntHP_NAME(1) = gstrName
             .CntHP.mcntHP_NAME(2) = gstrVER
-            .CntHP.mcntHP_NAME(0 + 3) = "店舗番号:"
-            .CntHP.mcntHP_NAME(0 + 4) = Format(gintIni店舗, "####0")
-            .CntHP.mcntHP_NAME(0 + 5) = "端末番号:"
-            .CntHP.mcntHP_NAME(0 + 6) = Format(gintIni端末, "####0")
-            .CntHP.mcntHP_NAME(0 + 7) = "担当者:"
-            .CntHP.mcntHP_NAME(0 + 8) = Format(glngIni担当者, "####0")
+            .CntHP.mcntHP_NAME(3) = "店舗番号:"
+            .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
+            .CntHP.mcntHP_NAME(5) = "端末番号:"
+            .CntHP.mcntHP_NAME(6) = Format(gintIni端末, "####0")
+            .CntHP.mcntHP_NAME(7) = "担当者:"
+            .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")
 
             If Len(mXml画面定義.Xmlプリンター.Trim) > 0 Then
                 .CntHP.mcntHP_NAME(11) = mXml画面定義.Xmlプリンター
@@ -476,14 +476,14 @@ Public Class mFrmTS0807
 
             ' ラジオボックスの見出し項目選択
             If .gudtラジオボックス項目Data(intRBN).mintFlag = 1 Then
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(intRBN).mblnchkNm6_Chk = True
-                ElseIf IsNumeric(gudtCommandData(1).mstrConnand) = False Then
+                ElseIf IsNumeric(gudtCommandData(1).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(intRBN).mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(intRBN).mblnchkNm6_Chk = True
                 Else
-                    Select Case CInt(gudtCommandData(1).mstrConnand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(intRBN).mblnchkNm1_Chk = True
                         Case 2
@@ -756,15 +756,15 @@ Public Class mFrmTS0807
         For I = 0 To strData.GetUpperBound(0)
             Select Case I
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
     End Sub
@@ -1525,7 +1525,7 @@ Public Class mFrmTS0807
     Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
         Dim intZ As Integer = 0
         Dim frm As New mFrmRptPrint
-        Dim Flm設定 As FrmTS0807_設定
+        Dim Frm設定 As FrmTS0807_設定
         With gFrmプリント範囲
             ' The progress bar and message area are cleared before each key is handled.
             .CntFP.mcntFPintPbar(1) = 0
@@ -1537,10 +1537,10 @@ Public Class mFrmTS0807
             ' e is the function key number from the range dialog.
             Select Case e
                 Case C_F設定 '設定
-                    Flm設定 = New FrmTS0807_設定
-                    Flm設定.ShowDialog()
-                    Flm設定.Dispose()
-                    Flm設定 = Nothing
+                    Frm設定 = New FrmTS0807_設定
+                    Frm設定.ShowDialog()
+                    Frm設定.Dispose()
+                    Frm設定 = Nothing
 
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1810,14 +1810,14 @@ Public Class mFrmTS0807
     ''' on screen.
     ''' </summary>
     Private Sub sub範囲日付を取得する(ByVal intNo As Integer, ByVal intJ As Integer)
-        Dim intTaisyousyouTuki As Integer
+        Dim intTaisyouTuki As Integer
         Dim intI As Integer
         Dim intRet As Integer
         Dim dtmKihonBi As DateTime
 
         ' The month box becomes yyyyMM and then yyyyMM00, so adding a day number gives a yyyyMMdd
         ' integer. Closing day 20 gives yyyyMM20.
-        intTaisyousyouTuki = CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100
+        intTaisyouTuki = CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100
         ' The first day of the selected month. It is used for month lengths and for stepping back
         ' one month.
         dtmKihonBi = CDate(Format((CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", "")) * 100 + 1), "0000/00/00"))
@@ -1825,9 +1825,9 @@ Public Class mFrmTS0807
         '終了日付の取得
         If gobjSiire.mintSime_date(intNo) = 99 Then    '月末
             intRet = DateTime.DaysInMonth(dtmKihonBi.Year, dtmKihonBi.Month)
-            gSiire_Item(intJ).intSime_DateE = intTaisyousyouTuki + intRet
+            gSiire_Item(intJ).intSime_DateE = intTaisyouTuki + intRet
         Else
-            gSiire_Item(intJ).intSime_DateE = intTaisyousyouTuki + gobjSiire.mintSime_date(intNo)       '締日
+            gSiire_Item(intJ).intSime_DateE = intTaisyouTuki + gobjSiire.mintSime_date(intNo)       '締日
         End If
 
         '開始日付の取得
@@ -1836,9 +1836,9 @@ Public Class mFrmTS0807
             intNo = intNo - 1
             If gobjSiire.mintSime_date(intNo) = 99 Then    '月末指定の場合
                 intRet = DateTime.DaysInMonth(dtmKihonBi.Year, dtmKihonBi.Month)
-                gSiire_Item(intJ).intSime_DateS = intTaisyousyouTuki + intRet
+                gSiire_Item(intJ).intSime_DateS = intTaisyouTuki + intRet
             Else
-                gSiire_Item(intJ).intSime_DateS = intTaisyousyouTuki + gobjSiire.mintSime_date(intNo) + 1   '前回締日の翌日
+                gSiire_Item(intJ).intSime_DateS = intTaisyouTuki + gobjSiire.mintSime_date(intNo) + 1   '前回締日の翌日
             End If
 
         Else

@@ -7,7 +7,7 @@ Public Module mdl共通
 
 #Region "構造体"
     Public Structure CommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     ''' <summary>チェックボックス・ラジオボックスの見出し定義（両方の配列で共用）</summary>
