@@ -363,9 +363,6 @@ Public Class RptTS0807_Out
 
     Private Sub RptTS0807_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
-        Dim Cnt_Column_Number As Integer = gdtbMain.Columns.Count
-        Dim Cnt_Column As Integer = 0
-
         ' Once mintI reaches the row count the report ends. With an empty table the first call
         ' sets EOF and no detail is printed.
         If mintI > mintDetailMax - 1 Then

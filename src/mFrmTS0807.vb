@@ -966,7 +966,6 @@ Public Class mFrmTS0807
     ''' <remarks></remarks>
     Private Sub subＣＳＶ書出処理()     '数量管理
         Dim intstatus As Integer = 0
-        Dim strFullPath As String = ""
 
         With gobjCommDB
             If .FncGET_MSG(26, 26) = True Then
@@ -994,8 +993,6 @@ Public Class mFrmTS0807
 
         'ファイルダイアログ（OpenFileDialog）で必要なら取得する。 
         gobjCommDB.pfcCSV_Write_Main()
-
-        strFullPath = gobjCommDB.mstrCSV_Write_File_Name
 
         intstatus = gobjCommDB.mintCSV_Write_Status                             '上記Command_Click()で値は決定している。
         ' Status 0 means a file was chosen. Statuses 1, 2 and any other value each show their own
@@ -1084,7 +1081,6 @@ Public Class mFrmTS0807
     End Function
 
     Private Function fncCSV_Write_Item() As Boolean        'ボデー行の作成
-        Dim intColumn As Integer = gdtbMain.Columns.Count
         Dim intRowCnt As Integer = 0
 
         Dim dROW As DataRow
@@ -1464,10 +1460,8 @@ Public Class mFrmTS0807
     End Sub
     Private Sub subMain_Insert_伝票年(ByVal Row As DataRow, ByVal intTenpo As Integer)
         Dim NewRow As DataRow = Nothing
-        Dim lngTenpo As Integer
 
         NewRow = gdtbMain.NewRow()
-        lngTenpo = CInt(Row("GTENPO"))
         NewRow("TENPO") = intTenpo
         NewRow("SIIRECD") = CInt(Row("GSIIRE"))
 
@@ -1676,10 +1670,6 @@ Public Class mFrmTS0807
         '#    if Textはnumberではない場合               #
         '############################################ 
 
-        Dim intlngTo As Integer = 0
-
-        intlngTo = e
-
     End Sub
     ''' <summary>
     ''' Validates the screen and builds the supplier list; False stops the key handler before any
@@ -1689,14 +1679,10 @@ Public Class mFrmTS0807
         Dim intLOOP As Integer
         Dim intlngSiire As Integer
         Dim intlngTo As Integer
-        Dim strSiireNm As String
 
         ' Both supplier boxes must hold numbers, because CInt throws on any other text.
         intlngSiire = CInt(gFrmプリント範囲.txt仕入先From.Text)
         intlngTo = CInt(gFrmプリント範囲.txt仕入先To.Text)
-
-        strSiireNm = Replace(gFrmプリント範囲.lbl仕入先.Text, "*", "")   '課題
-
 
 
         gblnTenpo_Item = gFrmプリント範囲.chk1_1.Checked
@@ -1897,7 +1883,6 @@ Public Class mFrmTS0807
         'PDFファイル出力
         '******************************************************************
         Dim intstatus As Integer = 0
-        Dim strFullPath As String = ""
 
         '書き込み用ファイルパス、ファイル名の初期化
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"       'サンプルのまま
@@ -1911,7 +1896,6 @@ Public Class mFrmTS0807
 
         gobjCommDB.pfcCSV_Write_Main()             'ファイルを開いてフルパスの取得及びチェック
 
-        strFullPath = gobjCommDB.mstrCSV_Write_File_Name     'フルパスの受け渡し
         intstatus = gobjCommDB.mintCSV_Write_Status
         If intstatus = 0 Then            'ステータス
 
@@ -2019,7 +2003,6 @@ Public Class mFrmTS0807
 
             '消す処理 
 
-            intCnt = 0
             If gblnZanariOnly = True Then
 
                 ' Walks backward because removing a row shifts the indexes of the rows after it; a
