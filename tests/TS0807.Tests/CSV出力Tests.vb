@@ -1,7 +1,7 @@
 Imports System.Text
 
 ''' <summary>
-''' F8 CSV 書出し（課題 5）：本来の subＣＳＶ書出処理 から共通部品の保存ダイアログ（pfcCSV_Write_Main）と
+''' F8 CSV 書出し：本来の subＣＳＶ書出処理 から共通部品の保存ダイアログ（pfcCSV_Write_Main）と
 ''' 書込み（pfcCSV_Write_Item）までを通す。ダイアログへは xdotool で利用者と同じく入力する。
 ''' </summary>
 Public Class CSV出力Tests

@@ -1,7 +1,7 @@
 Imports System.Threading
 
 ''' <summary>
-''' プリント範囲画面の自前の処理（課題 6）：Shift+F1 担当者変更、起動引数によるプリント条件、入力のバイト制限。
+''' プリント範囲画面の自前の処理：Shift+F1 担当者変更、起動引数によるプリント条件、入力のバイト制限。
 ''' キーと入力は xdotool で利用者と同じく送る。
 ''' </summary>
 Public Class プリント範囲Tests

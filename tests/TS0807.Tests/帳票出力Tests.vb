@@ -1,7 +1,7 @@
 Imports DataDynamics.ActiveReports
 
 ''' <summary>
-''' 帳票出力（課題 4）：F5 表示・F6 即印字・F7 ＰＤＦ を主画面の処理から mFrmRptPrint まで通し、見本データ
+''' 帳票出力：F5 表示・F6 即印字・F7 ＰＤＦ を主画面の処理から mFrmRptPrint まで通し、見本データ
 ''' （締日 0、2026/12/01～12/15、個別店舗と店舗合計）の帳票を見る。帳票の行はページ上の文字を上から、左から並べた文字列。
 ''' </summary>
 Public Class 帳票出力Tests
@@ -119,7 +119,7 @@ Public Class 帳票出力Tests
         Assert.Equal(メッセージ(29), 画面(Function() gFrmプリント範囲.CntFP.mcntFPstrMsg))
     End Sub
 
-    ' 取消と .pdf でない名前は書かず、帳票も作らない（SEQ そのまま）。最後に出るのはメッセージ 29（DESIGN §9）
+    ' 取消と .pdf でない名前は書かず、帳票も作らない（SEQ そのまま）。最後に出るのはメッセージ 29
     <Theory>
     <InlineData(Nothing)>
     <InlineData("kaikake.txt")>
