@@ -304,7 +304,7 @@ Public Class mFrmTS0807
     End Sub
     Private Sub FrmTS0807_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
-        '２．２画面初期処理 
+        '画面初期処理
         Dim i As Integer = 0        ' ループ用カウンター
         If gFrmプリント範囲 Is Nothing Then Exit Sub     'Load で閉じた（Mono は閉じたフォームにも Shown を送る）
         ' The main form is only a disabled host. All work happens in this dialog, and closing the
@@ -455,7 +455,7 @@ Public Class mFrmTS0807
 
             .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True    '年
 
-            '２．２画面初期処理 
+            '画面初期処理
             subCommand_処理()       'コマンド引数（１番目）でプリント条件（ラジオ２）を選ぶ
             .ShowDialog()
             ' ShowDialog blocks until the range dialog closes, so the program ends with it.
@@ -1588,10 +1588,10 @@ Public Class mFrmTS0807
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                             ';2013.04.10 Ins End
 
-                            intZ = subPDFFile_Out()         'ＰＤＦファイル作成
+                            intZ = fncPDFFile_Out()         'ＰＤＦファイル作成
                             ' The report form opens for PDF only when the file dialog returned
                             ' status 0. Any other status has already shown its message in
-                            ' subPDFFile_Out.
+                            ' fncPDFFile_Out.
                             If intZ = 0 Then      'ＰＤＦファイル作成が成功していれば
                                 gintPrintType = 3
                                 frm.ShowDialog()
@@ -1850,7 +1850,7 @@ Public Class mFrmTS0807
 #End Region
 
 #Region "PDFファイル出力"
-    Private Function subPDFFile_Out() As Integer     '数量管理
+    Private Function fncPDFFile_Out() As Integer     '数量管理
         '******************************************************************
         'PDFファイル出力
         '******************************************************************
