@@ -1200,21 +1200,21 @@ Public Class mFrmTS0807
 
     Private Sub Sub前残データ_Set(ByVal dROW As DataRow)
 
-        Dim lngTenpo As Integer
+        Dim intTenpo As Integer
         Dim Key(1) As Object
         Dim rowFind As DataRow
 
         ' Rows.Find relies on the (TENPO, SIIRECD) primary key set in subMainDataTable_Set, so
         ' each store and supplier pair always lands on a single row.
-        lngTenpo = CInt(dROW("GTENPO"))
+        intTenpo = CInt(dROW("GTENPO"))
 
         If gblnTenpo_Item = True Then     '明細ありの場合
-            Key(0) = lngTenpo
+            Key(0) = intTenpo
             Key(1) = CInt(dROW("GSIIRE"))
             '前残の集め方は、逐次データを追加修正していく
             rowFind = gdtbMain.Rows.Find(Key)
             If rowFind Is Nothing Then
-                subMain_Insert_前残(dROW, lngTenpo)            '追加処理
+                subMain_Insert_前残(dROW, intTenpo)            '追加処理
             Else
                 subMain_Update_前残(rowFind, dROW)      '修正処理
             End If
@@ -1294,19 +1294,19 @@ Public Class mFrmTS0807
     ''' </summary>
     Private Sub Sub伝票合計データ_Set(ByVal dROW As DataRow)
 
-        Dim lngTenpo As Integer
+        Dim intTenpo As Integer
         Dim Key(1) As Object
         Dim rowFind As DataRow
 
-        lngTenpo = CInt(dROW("GTENPO"))
+        intTenpo = CInt(dROW("GTENPO"))
 
         If gblnTenpo_Item = True Then     '明細ありの場合
-            Key(0) = lngTenpo
+            Key(0) = intTenpo
             Key(1) = CInt(dROW("GSIIRE"))
             '逐次データを追加修正していく
             rowFind = gdtbMain.Rows.Find(Key)
             If rowFind Is Nothing Then
-                subMain_Insert_伝票合計(dROW, lngTenpo)            '追加処理
+                subMain_Insert_伝票合計(dROW, intTenpo)            '追加処理
             Else
                 subMain_Update_伝票合計(rowFind, dROW)      '修正処理
             End If
@@ -1398,19 +1398,19 @@ Public Class mFrmTS0807
 
 #Region " 伝票年取得用ルーチン "
     Private Sub Sub伝票年データ_Set(ByVal dROW As DataRow)
-        Dim lngTenpo As Integer
+        Dim intTenpo As Integer
         Dim Key(1) As Object
         Dim rowFind As DataRow
 
-        lngTenpo = CInt(dROW("GTENPO"))
+        intTenpo = CInt(dROW("GTENPO"))
 
         If gblnTenpo_Item = True Then     '明細ありの場合
-            Key(0) = lngTenpo
+            Key(0) = intTenpo
             Key(1) = CInt(dROW("GSIIRE"))
             '逐次データを追加修正していく
             rowFind = gdtbMain.Rows.Find(Key)
             If rowFind Is Nothing Then
-                subMain_Insert_伝票年(dROW, lngTenpo)            '追加処理
+                subMain_Insert_伝票年(dROW, intTenpo)            '追加処理
             Else
                 subMain_Update_伝票年(rowFind, dROW)      '修正処理
             End If
@@ -1649,12 +1649,12 @@ Public Class mFrmTS0807
     ''' </summary>
     Private Function Fnc実行条件チェック() As Boolean
         Dim intLOOP As Integer
-        Dim intlngSiire As Integer
-        Dim intlngTo As Integer
+        Dim intSiireFrom As Integer
+        Dim intSiireTo As Integer
 
         ' Both supplier boxes must hold numbers, because CInt throws on any other text.
-        intlngSiire = CInt(gFrmプリント範囲.txt仕入先From.Text)
-        intlngTo = CInt(gFrmプリント範囲.txt仕入先To.Text)
+        intSiireFrom = CInt(gFrmプリント範囲.txt仕入先From.Text)
+        intSiireTo = CInt(gFrmプリント範囲.txt仕入先To.Text)
 
 
         gblnTenpo_Item = gFrmプリント範囲.chk1_1.Checked
@@ -1678,7 +1678,7 @@ Public Class mFrmTS0807
         With gobjSiire
             .mintKAISYA = gintIni会社
 
-            If .FncSIIRE範囲_取得(dtbSiire, intlngSiire, intlngTo) = True Then
+            If .FncSIIRE範囲_取得(dtbSiire, intSiireFrom, intSiireTo) = True Then
                 intLOOP = dtbSiire.Rows.Count
                 ' An empty supplier range returns False with no message and clears mdecRec_Cnt.
                 If intLOOP = 0 Then
